@@ -245,7 +245,7 @@ Friend Class TKCardI
         Get
             ' Derived, not stored. For example, a price of 100.00 with 40.00 used gives 60.00.
             ' Nothing clamps the result, so use above the price yields a negative balance.
-            Return decimal.Subtract(TKPrice, TKUseAmt)
+            Return TKPrice - TKUseAmt
         End Get
     End Property
 End Class
