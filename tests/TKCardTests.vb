@@ -1,5 +1,5 @@
 ''' <summary>
-''' The jobs of TKCard against the MariaDB that db/start.sh starts (setting TKCARD_DB).
+''' The record classes, App and CommException of TKCard against the MariaDB that db/start.sh starts (setting TKCARD_DB).
 ''' </summary>
 Public Class TKCardTests
     Implements IDisposable
